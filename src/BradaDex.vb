@@ -2679,13 +2679,13 @@ Module BradaDex
 
             ' 2. Definir una expresión regular para capturar el puerto
             ' Esta expresión es un poco más compleja: 
-            '   (?<=\[CAPITULOX\][\s\S]*?connect\s*=\s*\d+\.\d+\.\d+\.\d+:)  : Lookbehind - busca "connect" precedido por ":" justo después de la IP (se asume formato IP:PUERTO)
+            '   (?<=\[CAPITULOX\][^\[]*?connect\s*=\s*\d+\.\d+\.\d+\.\d+:)  : Lookbehind - busca "connect" precedido por ":" justo después de la IP (se asume formato IP:PUERTO), sin pasar a la siguiente sección
             '   (\d+) : Captura el puerto (un grupo de dígitos)
-            Dim patronPuerto As String = "(?<=\[CAPITULOX\][\s\S]*?connect\s*=\s*\d+\.\d+\.\d+\.\d+:)\d+"
+            Dim patronPuerto As String = "(?<=\[CAPITULOX\][^\[]*?connect\s*=\s*\d+\.\d+\.\d+\.\d+:)\d+"
 
             ' 3. Realizar el reemplazo usando Regex.Replace
             ' El parámetro RegexOptions.IgnoreCase se incluye para que la coincidencia sea insensible a mayúsculas/minúsculas,
-            ' y RegexOptions.Singleline se usa para que el punto (.) pueda coincidir con saltos de línea (aunque en este caso, gracias a [\s\S]*?, no sería estrictamente necesario).
+            ' y RegexOptions.Singleline se usa para que el punto (.) pueda coincidir con saltos de línea (aunque en este caso, gracias a [^\[]*?, no sería estrictamente necesario).
             contenidoConf = Regex.Replace(contenidoConf, patronPuerto, nuevoPuerto.ToString(), RegexOptions.IgnoreCase Or RegexOptions.Singleline)
 
             ' 4. Escribir el contenido modificado de regreso al archivo
