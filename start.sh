@@ -2,10 +2,15 @@
 # Starts JalveTec as its users do, with terminal, SQL Server instance and cashier on the command
 # line, in the folder work/, where C:/SierraDocs/Pdv holds EvoCfg.dat and the log and
 # C:/PelviLor/RelaySinPantallas/StunnelIC2 the stand-in stunnel.conf (MONO_IOMAP=all lets the
-# program's Windows paths stand). With no DISPLAY it runs under Xvfb.
+# program's Windows paths stand). The stand-ins of stubs/ run while it does. With no DISPLAY it runs
+# under Xvfb.
 set -eu
 cd "$(dirname "$0")"
 dotnet build src/JalveTec.vbproj
+dotnet build stubs/SqlServer/SqlServerStandIn.vbproj
+root=$(pwd)
+trap '"$root/stubs/services.sh" stop' EXIT
+stubs/services.sh start
 mkdir -p "work/C:/SierraDocs/Pdv" "work/C:/PelviLor/RelaySinPantallas/StunnelIC2"
 [ -f "work/C:/PelviLor/RelaySinPantallas/StunnelIC2/stunnel.conf" ] || cp stubs/stunnel.conf "work/C:/PelviLor/RelaySinPantallas/StunnelIC2/"
 cd work

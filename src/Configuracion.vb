@@ -38,6 +38,8 @@ Public Class Configuracion
                 End Select
             Next
         End If
+        ' PdvEvoCfg must exist before CboLoad lists the configured terminals.
+        BradaDex.RevisarBDPdv()
         ' While loadData is True, cboPos_SelectedIndexChanged returns at once, so clearing and
         ' refilling the list does not start a database read.
         loadData = True
@@ -193,6 +195,7 @@ Public Class Configuracion
             For Each resurem As BradaDexResultado In resultados
                 If resurem.Exito Then
                     Correctas += 1
+                    listaItalica.Add(resurem.Pos.PadLeft(2, "0"c))
                 Else
                     Erroneas += 1
                     ListaErrores.Add(resurem.Pos)
@@ -204,6 +207,7 @@ Public Class Configuracion
             If Erroneas > 0 Then mensaje &= vbNewLine + vbNewLine + "Datos de " & Erroneas & " terminales grabados con error!!." + vbNewLine + String.Join(", ", ListaErrores.ToArray)
 
             TxbRespuesta.Text = mensaje
+            cboPos.Refresh()
 
         Else
             Dim GrabadaConfiguracionBDPdv As Boolean = BradaDex.BradaDexGrabarConfiguracionBDPdv(mPos, ConfiguracionTxb)

@@ -1,0 +1,31 @@
+Imports System.Drawing
+
+''' <summary>
+''' The start form as the program opens it (J1) and its stunnel buttons (J7).
+''' </summary>
+Public Class ConfiguracionTests
+
+    Public Sub New()
+        TestEnvironment.Prepare()
+    End Sub
+
+    <Fact>
+    Public Sub TheStartFormLoadsTerminal00AndControlsStunnel()
+        Using form As New Configuracion
+            form.Show()
+
+            Assert.Equal("00", mPos)
+            Assert.Equal("127.0.0.1", form.TxbIp_2.Text)
+            Assert.Equal("11000", form.TxbPuerto_2.Text)
+            Assert.Equal("Ambiente de Produccion", form.lblEnv.Text)
+            Assert.StartsWith("Estado actual: ", form.TxbRespuesta.Text)
+
+            form.StunnelStop()
+            Assert.Equal(Color.LightCoral, form.BtnStateStunnel.BackColor)
+            form.StunnelRestart()
+            Assert.Equal("Servicio iniciado con éxito.", form.TxbRespuesta.Text)
+            Assert.Equal(Color.LightGreen, form.BtnStateStunnel.BackColor)
+        End Using
+    End Sub
+
+End Class
