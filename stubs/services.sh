@@ -1,7 +1,8 @@
 #!/usr/bin/env bash
 # Starts or stops the stand-ins of stubs/ for the hosts these machines lack: PostgreSQL (Debian's,
-# its data kept in $JALVETEC_STATE) with the SQL Server stand-in in front of it on 127.0.0.1:1433.
-# Build the stand-ins first (dotnet build stubs/SqlServer/SqlServerStandIn.vbproj).
+# its data kept in $JALVETEC_STATE) with the SQL Server stand-in in front of it on 127.0.0.1:1433,
+# and the payment relay stand-in on 127.0.0.1:11000. Build the stand-ins first
+# (dotnet build stubs/SqlServer/SqlServerStandIn.vbproj; dotnet build stubs/Relay/RelayStandIn.vbproj).
 # Usage: stubs/services.sh start|stop
 set -u
 root=$(cd "$(dirname "$0")/.." && pwd)
@@ -28,7 +29,9 @@ start() {
   as_postgres "$pgbin/pg_ctl" -D "$state/pg" -o "-p $pgport -k /tmp -c listen_addresses=127.0.0.1" -l "$state/pg.log" -w start >/dev/null || return 1
   dotnet "$root/stubs/SqlServer/bin/Debug/net10.0/SqlServerStandIn.dll" "Host=127.0.0.1;Port=$pgport;Username=jalvetec" 1433 BDPdv "$root/src/PdvPos.sql" >"$state/sqlserver.log" 2>&1 &
   echo $! >"$state/sqlserver.pid"
-  wait_port 1433
+  dotnet "$root/stubs/Relay/bin/Debug/net10.0/RelayStandIn.dll" 11000 >"$state/relay.log" 2>&1 &
+  echo $! >"$state/relay.pid"
+  wait_port 1433 && wait_port 11000
 }
 
 stop() {

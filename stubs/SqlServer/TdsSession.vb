@@ -84,6 +84,7 @@ Public Class TdsSession
     ''' Sends a reply (packet type 4) split into packets of the negotiated size.
     ''' </summary>
     Private Sub Send(payload As Byte())
+        Dim packets As New MemoryStream
         Dim offset As Integer = 0
         Dim packetId As Byte = 1
         Do
@@ -91,13 +92,13 @@ Public Class TdsSession
             Dim last As Boolean = offset + size >= payload.Length
             Dim length As Integer = size + 8
             Dim header As Byte() = {4, CByte(If(last, 1, 0)), CByte(length >> 8), CByte(length And &HFF), 0, 0, packetId, 0}
-            _stream.Write(header, 0, 8)
-            _stream.Write(payload, offset, size)
+            packets.Write(header, 0, 8)
+            packets.Write(payload, offset, size)
             offset += size
             packetId = CByte((packetId + 1) And &HFF)
             If last Then Exit Do
         Loop
-        _stream.Flush()
+        _stream.Write(packets.ToArray(), 0, CInt(packets.Length))
     End Sub
 
 #End Region
