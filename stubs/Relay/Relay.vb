@@ -142,10 +142,8 @@ Public Class Relay
 
     Private Function Cancel(form As String, fields As Dictionary(Of String, String)) As String
         Dim original As Long
-        Dim sale As List(Of KeyValuePair(Of String, String)) = Nothing
-        If Not Long.TryParse(Field(fields, "trn_orig_id"), original) OrElse Not _sales.TryGetValue(original, sale) Then
-            Return Refused(form, 1, "Transaccion no encontrada: " & Field(fields, "trn_orig_id"))
-        End If
+        Dim sale As List(Of KeyValuePair(Of String, String)) = OriginalSale(fields, original)
+        If sale Is Nothing Then Return Refused(form, 1, "Transaccion no encontrada: " & Field(fields, "trn_orig_id"))
         If Not _cancelled.Add(original) Then
             Return Refused(form, 1, "Transaccion ya cancelada: " & original)
         End If
@@ -161,11 +159,18 @@ Public Class Relay
 
     Private Function Reprint(form As String, fields As Dictionary(Of String, String)) As String
         Dim original As Long
-        Dim sale As List(Of KeyValuePair(Of String, String)) = Nothing
-        If Not Long.TryParse(Field(fields, "trn_orig_id"), original) OrElse Not _sales.TryGetValue(original, sale) Then
-            Return Refused(form, 1, "Transaccion no encontrada: " & Field(fields, "trn_orig_id"))
-        End If
+        Dim sale As List(Of KeyValuePair(Of String, String)) = OriginalSale(fields, original)
+        If sale Is Nothing Then Return Refused(form, 1, "Transaccion no encontrada: " & Field(fields, "trn_orig_id"))
         Return Reply(form, sale)
+    End Function
+
+    ''' <summary>
+    ''' The approved sale that trn_orig_id names, or Nothing.
+    ''' </summary>
+    Private Function OriginalSale(fields As Dictionary(Of String, String), ByRef original As Long) As List(Of KeyValuePair(Of String, String))
+        Dim sale As List(Of KeyValuePair(Of String, String)) = Nothing
+        If Long.TryParse(Field(fields, "trn_orig_id"), original) Then _sales.TryGetValue(original, sale)
+        Return sale
     End Function
 
     Private Function NextTrnId() As Long
