@@ -7,8 +7,6 @@
 set -eu
 cd "$(dirname "$0")"
 dotnet build src/JalveTec.vbproj
-dotnet build stubs/SqlServer/SqlServerStandIn.vbproj
-dotnet build stubs/Relay/RelayStandIn.vbproj
 root=$(pwd)
 trap '"$root/stubs/services.sh" stop' EXIT
 stubs/services.sh start

@@ -4,8 +4,6 @@
 set -eu
 cd "$(dirname "$0")"
 dotnet build tests/JalveTec.Tests/JalveTec.Tests.vbproj
-dotnet build stubs/SqlServer/SqlServerStandIn.vbproj
-dotnet build stubs/Relay/RelayStandIn.vbproj
 export JALVETEC_STATE=$(mktemp -d)
 trap 'stubs/services.sh stop; rm -rf "$JALVETEC_STATE"' EXIT
 stubs/services.sh start

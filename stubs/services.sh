@@ -1,8 +1,7 @@
 #!/usr/bin/env bash
 # Starts or stops the stand-ins of stubs/ for the hosts these machines lack: PostgreSQL (Debian's,
 # its data kept in $JALVETEC_STATE) with the SQL Server stand-in in front of it on 127.0.0.1:1433,
-# and the payment relay stand-in on 127.0.0.1:11000. Build the stand-ins first
-# (dotnet build stubs/SqlServer/SqlServerStandIn.vbproj; dotnet build stubs/Relay/RelayStandIn.vbproj).
+# and the payment relay stand-in on 127.0.0.1:11000, building the stand-ins first.
 # Usage: stubs/services.sh start|stop
 set -u
 root=$(cd "$(dirname "$0")/.." && pwd)
@@ -21,6 +20,8 @@ wait_port() {
 
 start() {
   stop
+  dotnet build "$root/stubs/SqlServer/SqlServerStandIn.vbproj" >/dev/null || return 1
+  dotnet build "$root/stubs/Relay/RelayStandIn.vbproj" >/dev/null || return 1
   mkdir -p "$state"
   [ "$(id -u)" = 0 ] && chown postgres "$state"
   if [ ! -d "$state/pg" ]; then

@@ -4,7 +4,6 @@
 '
 ' Usage: SqlServerStandIn <PostgreSQL connection string> [port, 1433] [database, BDPdv] [T-SQL file...]
 ' The files are run in that database when the stand-in creates it.
-Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
