@@ -88,7 +88,7 @@ Module BradaDex
 
             'Si la referencia es igual a "" quiere decir que es una trama donde se manda la suma de la venta con la propina
             'Y el monto de la propina por separado
-            If full_ref = "" Then
+            If full_ref = "," Then
                 ' Amounts are formatted with the invariant culture and keep their scale, so
                 ' 125.50D is sent as "125.50", never "125,50". The tip travels in its own field.
                 stDataEnvio = "dcs_form=T060S000" &
@@ -584,8 +584,9 @@ Module BradaDex
 
             ' Then encode
             Dim bytesToSend As Byte() = ASCII.GetBytes(dataComposed)
+            ' The relay password is logged masked.
             If enableDebugv5 Then
-                LogDebug("[EVO] TX: " & dataComposed, mPos, reqForm, elapsedTime)
+                LogDebug("[EVO] TX: " & Regex.Replace(dataComposed, "(\|trn_password=)[^|]*", "$1****"), mPos, reqForm, elapsedTime)
             End If
 
             Dim port As Integer
@@ -969,12 +970,13 @@ Module BradaDex
         ' creates PdvEvoCfg with a seed row for POS '00', and PdvEvoCdx, when they are missing,
         ' then adds the later columns one by one. Any error returns False, which sends the readers
         ' to their fallback.
+        ' Declared before Try so the catch can release them.
+        Dim Conn As New SqlClient.SqlConnection
+        Dim Cmd As New SqlClient.SqlCommand
         Try
             ' Creamos una nueva conexión a la Base de datos
             ' de pdv, con esta conexion revisaremos si eiste la tabla 
             ' de config evo y transacciones evo 
-            Dim Conn As New SqlClient.SqlConnection
-            Dim Cmd As New SqlClient.SqlCommand
             ' Declaramos una nueva conexión 
             Dim sqlConn As New SqlClient.SqlConnection
             ' Se le asigna la cadena de conexión a la conexión que creamos 
@@ -1211,6 +1213,8 @@ Module BradaDex
         Catch ex As Exception
 
             LogError(ex.Message, ex, mPos, "RevisarBDPdv")
+            Cmd.Dispose()
+            Conn.Dispose()
 
             Return False
 

@@ -44,13 +44,14 @@ Public Class Configuracion
         ' refilling the list does not start a database read.
         loadData = True
         CboLoad()
-        loadData = False
 
-        ' Items.Clear in CboLoad left the index at -1, so setting 0 here, with loadData already
-        ' False, raises SelectedIndexChanged. That handler sets mPos to "00" and runs
-        ' LeerConfiguracionBDPdv before LeerConfiguracion below, replacing any mPos set earlier in
-        ' this method.
-        cboPos.SelectedIndex = 0
+        ' The terminal from the arguments or the file is selected while loadData is still True, so
+        ' the handler neither reads it nor rewrites the file; LeerConfiguracion below reads it once.
+        ' mPos takes the list's form, as in the handler: "2" becomes "02", and text that is no
+        ' number selects "00".
+        cboPos.SelectedIndex = CInt(Val(mPos))
+        mPos = cboPos.SelectedIndex.ToString.PadLeft(2, "0"c)
+        loadData = False
         LeerConfiguracion()
         TxbCajero.Text = mEmp
         ' Both values must lie within 1..65535, the range set on these controls, or the assignment
@@ -889,15 +890,15 @@ Public Class Configuracion
                         Next
                     End Using
 
-                    ' If Commit fails, the catch below adds a failed entry for every pos on top of
-                    ' those the loop already added, so a pos can appear twice in the results and
-                    ' in the counts built from them.
+                    ' If Commit fails, nothing was saved, so the catch below replaces the loop's
+                    ' entries with a failed one for every pos.
                     tran.Commit()
                 Catch ex As Exception
                     Try
                         tran.Rollback()
                     Catch
                     End Try
+                    resultados.Clear()
 
                     For Each pos As String In listaPos
                         Dim res As New BradaDexResultado()

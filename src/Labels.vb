@@ -63,7 +63,7 @@ Public Class Labels
                     Cmm.Parameters.Clear()
                 End Using
             End Using
-            MessageBox.Show("Datos grabados en BD correctamente!.", "Configuracion", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("Datos grabados en BD correctamente!.", "Configuracion", MessageBoxButtons.OK, MessageBoxIcon.Information)
             ' Reloading shows what the store now holds, not just what was typed.
             LoadData()
 

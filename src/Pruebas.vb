@@ -71,6 +71,10 @@ Public Class Pruebas
         ' An empty POS means this terminal has no settings row. "00" is the default row, and
         ' "9999" means the database could not be read. On No, the empty settings still fill the
         ' fields below.
+        If ConfiguracionBradaDex.POS = "9999" Then
+            MessageBox.Show("Error accesando BDPdv, favor de revisar propiedades de conexion.", "Configuracion no encontrada", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return
+        End If
         If ConfiguracionBradaDex.POS = "" Then
             Dim preg As Integer = MessageBox.Show("Terminal " & mPos & " no tiene valores de configuracion, Quiere que se tomen los valores por defecto?.", "Configuracion no encontrada", MessageBoxButtons.YesNo)
             Select Case preg

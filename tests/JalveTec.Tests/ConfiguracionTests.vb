@@ -11,10 +11,14 @@ Public Class ConfiguracionTests
 
     <Fact>
     Public Sub TheStartFormLoadsTerminal00AndControlsStunnel()
+        File.Delete(strDatFile)
         Using form As New Configuracion
             form.Show()
 
+            ' The runner's first argument stands where the terminal does; it is no number, so "00".
             Assert.Equal("00", mPos)
+            Assert.Equal(0, form.cboPos.SelectedIndex)
+            Assert.False(File.Exists(strDatFile))
             Assert.Equal("127.0.0.1", form.TxbIp_2.Text)
             Assert.Equal("11000", form.TxbPuerto_2.Text)
             Assert.Equal("Ambiente de Produccion", form.lblEnv.Text)

@@ -121,14 +121,15 @@ Public Class RelayTests
         SetLogDirectory(folder)
         Dim logFile As String = Path.Combine(folder, "BradaDex-" & DateTime.Now.ToString("yyyyMMdd") & ".log")
         Configure("54", "clave", 0)
-        Configure("55", "clave", 1)
+        Configure("55", "clave-55", 1)
 
         BradaDexVenta(20D, 0D, "54", "1071", "12", 1)
         Assert.DoesNotContain(File.ReadAllLines(logFile), Function(l) l.Contains("|DEBUG|"))
 
         BradaDexVenta(20D, 0D, "55", "1071", "12", 1)
         Dim debug As String() = File.ReadAllLines(logFile).Where(Function(l) l.Contains("|DEBUG|")).ToArray()
-        Assert.Contains(debug, Function(l) l.Contains("[EVO] TX: 0") AndAlso l.Contains("dcs_form=T060S000"))
+        Assert.Contains(debug, Function(l) l.Contains("[EVO] TX: 0") AndAlso l.Contains("dcs_form=T060S000") AndAlso l.Contains("trn_password=****"))
+        Assert.DoesNotContain(debug, Function(l) l.Contains("clave-55"))
         Assert.Contains(debug, Function(l) l.Contains("[EVO] RX done in") AndAlso l.Contains("trn_internal_respcode=-1"))
     End Sub
 
