@@ -1,7 +1,7 @@
 Imports System.Drawing
 
 ''' <summary>
-''' The start form as the program opens it (J1) and its stunnel buttons (J7).
+''' The start form as the program opens it and its stunnel buttons.
 ''' </summary>
 Public Class ConfiguracionTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' EvoCfg.dat, read at start when there are no arguments (J5).
+''' EvoCfg.dat, read at start when there are no arguments.
 ''' </summary>
 Public Class DatFileTests
 

@@ -1,8 +1,8 @@
 Imports System.Data.SqlClient
 
 ''' <summary>
-''' The terminal settings, receipt texts and operation records in BDPdv (J1, J2, J4, J8, J9),
-''' through the SQL Server stand-in.
+''' The terminal settings, receipt texts and operation records in BDPdv, through the SQL Server
+''' stand-in.
 ''' </summary>
 Public Class DatabaseTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The daily log every job writes to (J14).
+''' The daily log every job writes to.
 ''' </summary>
 Public Class LogTests
 

@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Net.Sockets
 
 ''' <summary>
-''' The relay client every relay job goes through (J13).
+''' The relay client every relay job goes through.
 ''' </summary>
 Public Class RelayClientTests
 

@@ -1,6 +1,5 @@
 ''' <summary>
-''' The payment jobs through the relay stand-in, called as the forms call them (J3, J4, J6, J9-J11,
-''' J13).
+''' The payment jobs through the relay stand-in, called as the forms call them.
 ''' </summary>
 Public Class RelayTests
 

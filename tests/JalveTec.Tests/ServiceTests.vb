@@ -1,7 +1,7 @@
 Imports System.ServiceProcess
 
 ''' <summary>
-''' The stunnel and upayservice services (J7) and the port switch of the pinpad key load (J6).
+''' The stunnel and upayservice services and the port switch of the pinpad key load.
 ''' </summary>
 Public Class ServiceTests
 
