@@ -1411,7 +1411,7 @@ Module BradaDex
         ' columns are not written; an insert gets their column defaults and an update keeps the
         ' stored text.
         Try
-            Dim folio As Integer
+            Dim resultado As Integer
 
             ' The return value is ignored. If the table check fails, the command itself fails and
             ' the method returns False.
@@ -1538,9 +1538,9 @@ Module BradaDex
 
                     oConn.Open()
                     ' The 1 or 0 from the batch is converted to Integer.
-                    folio = oCmd.ExecuteScalar()
+                    resultado = oCmd.ExecuteScalar()
                     oCmd.Parameters.Clear()
-                    If folio = 0 Then
+                    If resultado = 0 Then
                         'Mensaje que se actulizo el registro
                     End If
 
@@ -2906,7 +2906,7 @@ Module BradaDex
                                      trnFe As Integer, amount As Decimal,
                                      isCancellation As Boolean, isReprint As Boolean,
                                      cvmLimit As Decimal,
-                                     firmaChip As String, firmaCtls As String, firmaNrma As String) As String
+                                     firmaChip As String, firmaCtls As String, firmaNormal As String) As String
         ' These defaults match the column defaults added in RevisarBDPdv, so an empty configured
         ' text prints the same legend, padding included.
         Dim FIRMA_DEFAULT_CHIP As String = "    AUTORIZADO CON FIRMA ELECTRONICA    "
@@ -2915,12 +2915,12 @@ Module BradaDex
 
         If String.IsNullOrEmpty(firmaChip) Then firmaChip = FIRMA_DEFAULT_CHIP
         If String.IsNullOrEmpty(firmaCtls) Then firmaCtls = FIRMA_DEFAULT_CTLS
-        If String.IsNullOrEmpty(firmaNrma) Then firmaNrma = FIRMA_DEFAULT_NORMAL
+        If String.IsNullOrEmpty(firmaNormal) Then firmaNormal = FIRMA_DEFAULT_NORMAL
 
         ' Las reimpresiones y cancelaciones siempre llevaran firma.
-        If isReprint Then Return firmaNrma
+        If isReprint Then Return firmaNormal
         ' Cancellations and reprints return the signature line before the input mode is looked at.
-        If isCancellation Then Return firmaNrma
+        If isCancellation Then Return firmaNormal
 
         ' Modes 1, 2 and any unlisted mode give the signature line, 5 gives the contactless text,
         ' and 7 gives the chip text only when trnFe is 1.
@@ -2928,7 +2928,7 @@ Module BradaDex
 
             Case 1, 2
                 ' No es tarjeta chip, banda o c presente
-                Return firmaNrma
+                Return firmaNormal
 
             Case 5 ' Cuando es contactless
                 ' chips (usan la misma lógica de mobile/ Sin firma)
@@ -2942,10 +2942,10 @@ Module BradaDex
                     Return firmaChip
                 Else
                     ' Artificio
-                    Return firmaNrma
+                    Return firmaNormal
                 End If
             Case Else
-                Return firmaNrma
+                Return firmaNormal
         End Select
 
     End Function

@@ -193,13 +193,13 @@ Public Class Configuracion
             Next
 
             Dim resultados As List(Of BradaDexResultado) = BradaDexGrabarAllBDPdv(listaPos, ConfiguracionTxb)
-            For Each resurem As BradaDexResultado In resultados
-                If resurem.Exito Then
+            For Each resultado As BradaDexResultado In resultados
+                If resultado.Exito Then
                     Correctas += 1
-                    listaItalica.Add(resurem.Pos.PadLeft(2, "0"c))
+                    listaConfiguradas.Add(resultado.Pos.PadLeft(2, "0"c))
                 Else
                     Erroneas += 1
-                    ListaErrores.Add(resurem.Pos)
+                    ListaErrores.Add(resultado.Pos)
                 End If
             Next
             ' For example, 12 saved and 2 failed reports both counts, followed by the failed
@@ -216,7 +216,7 @@ Public Class Configuracion
                 TxbRespuesta.Text = mStrTramaResp + vbNewLine + vbNewLine + "Datos de terminal " & mPos & " grabados en BD correctamente!."
                 ' Marks the terminal as configured. Refresh redraws cboPos so its number is shown
                 ' in bold green.
-                listaItalica.Add(mPos.PadLeft(2, "0"c))
+                listaConfiguradas.Add(mPos.PadLeft(2, "0"c))
                 cboPos.Refresh()
             Else
                 TxbRespuesta.Text = mStrTramaResp + vbNewLine + vbNewLine + "Error al grabar datos en BD!."
@@ -372,7 +372,7 @@ Public Class Configuracion
         End Try
     End Function
 
-    Private Sub BtnConfiguracion_Click(sender As Object, e As EventArgs) Handles BtnGrabarConfiguracion.Click
+    Private Sub BtnGrabarConfiguracion_Click(sender As Object, e As EventArgs) Handles BtnGrabarConfiguracion.Click
         GrabarConfiguracionStunnel()
     End Sub
 
@@ -380,7 +380,7 @@ Public Class Configuracion
         LeerConfiguracionStunnel()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles BtnInicializarPinpad.Click
+    Private Sub BtnInicializarPinpad_Click(sender As Object, e As EventArgs) Handles BtnInicializarPinpad.Click
         InicializarPinpadSTunnel()
     End Sub
 
@@ -671,7 +671,7 @@ Public Class Configuracion
 
 #Region "ComboPos"
 
-    Private listaItalica As New List(Of String)
+    Private listaConfiguradas As New List(Of String)
     Private loadData As Boolean = False
 
     ''' <summary>
@@ -689,13 +689,13 @@ Public Class Configuracion
                 cont += 1
             Loop
             Dim dt As DataTable = GetEvoPosDt()
-            listaItalica.Clear()
+            listaConfiguradas.Clear()
             If dt IsNot Nothing Then
                 For Each row As DataRow In dt.Rows
                     Dim pos As String = row.Item(0).ToString()
                     ' PdvEvoCfg keys are padded to match the two-digit prefix drawn in the list,
                     ' so "7" becomes "07".
-                    listaItalica.Add(pos.PadLeft(2, "0"c))
+                    listaConfiguradas.Add(pos.PadLeft(2, "0"c))
                 Next
             End If
         Catch ex As Exception
@@ -715,36 +715,36 @@ Public Class Configuracion
         Dim fullText As String = combo.Items(e.Index).ToString()
         ' The first two characters are the terminal number. The rest of the text is drawn after
         ' them, offset by their measured width.
-        Dim parteItalica As String = fullText.Substring(0, 2).Trim()
+        Dim parteNumero As String = fullText.Substring(0, 2).Trim()
         Dim parteNormal As String = fullText.Substring(2)
 
         ' "00" is never marked. Terminals with a PdvEvoCfg row are drawn bold in dark green; the
         ' others are drawn italic in the normal colour.
-        Dim esItalica As Boolean = If(parteItalica = "00", False, listaItalica.Contains(parteItalica))
+        Dim esConfigurada As Boolean = If(parteNumero = "00", False, listaConfiguradas.Contains(parteNumero))
         ' set colors
         e.DrawBackground()
         Dim gfx As Graphics = e.Graphics
-        Dim colorBold As Color
-        Dim fontBold As Font
-        If esItalica Then
-            fontBold = New Font(combo.Font, FontStyle.Bold)
-            colorBold = Color.DarkGreen
+        Dim colorNumero As Color
+        Dim fontNumero As Font
+        If esConfigurada Then
+            fontNumero = New Font(combo.Font, FontStyle.Bold)
+            colorNumero = Color.DarkGreen
         Else
-            fontBold = New Font(combo.Font, FontStyle.Italic)
-            colorBold = e.ForeColor
+            fontNumero = New Font(combo.Font, FontStyle.Italic)
+            colorNumero = e.ForeColor
         End If
         Dim fontNormal As Font = combo.Font
-        Dim sizeBold As SizeF = gfx.MeasureString(parteItalica, fontBold)
-        Using brushGreen As New SolidBrush(colorBold)
-            gfx.DrawString(parteItalica, fontBold, brushGreen, e.Bounds.X, e.Bounds.Y)
+        Dim sizeNumero As SizeF = gfx.MeasureString(parteNumero, fontNumero)
+        Using brushNumero As New SolidBrush(colorNumero)
+            gfx.DrawString(parteNumero, fontNumero, brushNumero, e.Bounds.X, e.Bounds.Y)
         End Using
         Using brushBlack As New SolidBrush(e.ForeColor)
-            gfx.DrawString(parteNormal, fontNormal, brushBlack, e.Bounds.X + sizeBold.Width, e.Bounds.Y)
+            gfx.DrawString(parteNormal, fontNormal, brushBlack, e.Bounds.X + sizeNumero.Width, e.Bounds.Y)
         End Using
 
         e.DrawFocusRectangle()
         ' Only the derived font is disposed here; combo.Font belongs to the control.
-        fontBold.Dispose()
+        fontNumero.Dispose()
     End Sub
 
     ''' <summary>

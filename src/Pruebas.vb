@@ -1,5 +1,5 @@
 Public Class Pruebas
-    Private Sub Principal_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Pruebas_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Clears every text box except TxbPOS, so this must run before the fields are filled
         ' below, or it would wipe them.
         ClearData(Controls)
