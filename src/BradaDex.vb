@@ -404,7 +404,6 @@ Module BradaDex
             Catch ex As Exception
             End Try
             Try
-                Dim s As New ServiceController("upayservice")
                 ' upayservice is restarted last, once stunnel is back on the sales port.
                 svcUPayService.StartOrRestart()
 
@@ -594,14 +593,13 @@ Module BradaDex
             ' loaded, falls back to 11000, the same value the seed row stores.
             If Not Integer.TryParse(portHost, port) Then port = 11000
             Dim isInteractive As Boolean = IsInteractiveOperationv5(reqForm)
-            Dim timeoutMsTrama As Integer = timeoutMs
             Using client As New TcpClient()
                 client.NoDelay = True
                 ' TcpClient.Connect does not honour these timeouts, so an unreachable host waits
                 ' for the system connect timeout. The stream ReadTimeout set below acts on the
                 ' same socket and replaces this receive timeout with the short per-read value.
-                client.ReceiveTimeout = timeoutMsTrama
-                client.SendTimeout = timeoutMsTrama
+                client.ReceiveTimeout = timeoutMs
+                client.SendTimeout = timeoutMs
                 client.Connect(ipHost, port)
 
                 Using networkStream As NetworkStream = client.GetStream()
@@ -619,14 +617,14 @@ Module BradaDex
 
                     networkStream.ReadTimeout = subReadTimeoutMs
                     ' The frame is written in a single call, so the write keeps the full budget.
-                    networkStream.WriteTimeout = timeoutMsTrama
+                    networkStream.WriteTimeout = timeoutMs
 
                     networkStream.Write(bytesToSend, 0, bytesToSend.Length)
                     networkStream.Flush()
 
                     ' sw has been running since before the connect, so the reader's total limit
                     ' already includes connect and send time.
-                    response = ReadFinalTransactionResponsev5(networkStream, timeoutMsTrama, sw, reqForm)
+                    response = ReadFinalTransactionResponsev5(networkStream, timeoutMs, sw, reqForm)
 
                 End Using
             End Using
@@ -977,11 +975,8 @@ Module BradaDex
             ' Creamos una nueva conexión a la Base de datos
             ' de pdv, con esta conexion revisaremos si eiste la tabla 
             ' de config evo y transacciones evo 
-            ' Declaramos una nueva conexión 
-            Dim sqlConn As New SqlClient.SqlConnection
             ' Se le asigna la cadena de conexión a la conexión que creamos 
-            sqlConn.ConnectionString = modStrCnnBDPdv
-            Conn = sqlConn
+            Conn.ConnectionString = modStrCnnBDPdv
             ' Abre la conexión 
             Conn.Open()
             Cmd.Connection = Conn
@@ -1321,7 +1316,6 @@ Module BradaDex
         Dim respuestaConfiguraciones As New List(Of JalveTec)
 
         Dim dtConfig As New DataTable
-        Dim condicionConfig As JalveTec
         Dim tmpCondicionConfig As JalveTec
 
         ' Same rules as the single-POS reader. The fallback list holds one entry with POS "9999".
@@ -1379,8 +1373,7 @@ Module BradaDex
                     tmpCondicionConfig.FirmaCtls = objDataRow.Field(Of String)("PdvEvoCfg_FirmaCtls")
                     tmpCondicionConfig.FirmaNormal = objDataRow.Field(Of String)("PdvEvoCfg_FirmaNormal")
 
-                    condicionConfig = tmpCondicionConfig
-                    respuestaConfiguraciones.Add(condicionConfig)
+                    respuestaConfiguraciones.Add(tmpCondicionConfig)
                 Next objDataRow
 
             Catch ex As Exception
@@ -1391,8 +1384,7 @@ Module BradaDex
             Dim tmpCondicionConfig2 As New JalveTec
 
             tmpCondicionConfig2.POS = "9999"
-            condicionConfig = tmpCondicionConfig2
-            respuestaConfiguraciones.Add(condicionConfig)
+            respuestaConfiguraciones.Add(tmpCondicionConfig2)
         End If
 
         Return respuestaConfiguraciones
@@ -2478,7 +2470,6 @@ Module BradaDex
             Dim properties As PropertyInfo() = GetType(TelmeDorRespuestaTransaccion).GetProperties()
 
             For Each [property] In properties
-                Dim propertyName As String = [property].Name
                 Dim propertyValue = [property].GetValue(ParametrosBradadex, Nothing)
                 ' Nothing and "" both compare equal to Nothing here, so every string property ends
                 ' up non-null. The PdvEvoCdx insert needs that, since SqlClient treats a parameter
@@ -2621,7 +2612,6 @@ Module BradaDex
             ' Same normalisation as in RespuestaAClase. Fields the reply does not carry, such as
             ' TunnelTimeout or CvmLimit, keep whatever the class sets.
             For Each [property] In properties
-                Dim propertyName As String = [property].Name
                 Dim propertyValue = [property].GetValue(respuesta, Nothing)
                 If [property].PropertyType Is GetType(String) AndAlso propertyValue = Nothing Then
                     [property].SetValue(respuesta, String.Empty, Nothing)
@@ -2720,7 +2710,7 @@ Module BradaDex
                 Dim allLines() As String = File.ReadAllLines(strDatFile)
 
                 If allLines(0) = String.Empty Then
-                    allLines(0) = Dns.GetHostName().ToString() & "\SQLEXPRESS,1433"
+                    allLines(0) = Dns.GetHostName() & "\SQLEXPRESS,1433"
                 End If
                 modSvrSQL = allLines(0)
                 mPos = allLines(1)
@@ -2772,7 +2762,7 @@ Module BradaDex
                 ' A missing file is created with defaults and then read back through the same
                 ' steps. POS is "01" here, but "05" in LeerArchivoDatPorts.
                 Dim datFile As StreamWriter = New StreamWriter(strDatFile, False)
-                datFile.WriteLine(Dns.GetHostName().ToString() & "\SQLEXPRESS,1433")
+                datFile.WriteLine(Dns.GetHostName() & "\SQLEXPRESS,1433")
                 datFile.WriteLine("01")
                 datFile.WriteLine("1071")
                 datFile.WriteLine("0")
@@ -2790,7 +2780,7 @@ Module BradaDex
                 Dim allLines() As String = File.ReadAllLines(strDatFile)
 
                 If allLines(0) = String.Empty Then
-                    allLines(0) = Dns.GetHostName().ToString() & "\SQLEXPRESS,1433"
+                    allLines(0) = Dns.GetHostName() & "\SQLEXPRESS,1433"
                 End If
                 modSvrSQL = allLines(0)
                 mPos = allLines(1)
@@ -2858,7 +2848,7 @@ Module BradaDex
             'Si no existe el archivo, creamos uno con datos genericos 
             Try
                 Dim datFile As StreamWriter = New StreamWriter(strDatFile, False)
-                datFile.WriteLine(Dns.GetHostName().ToString() & "\SQLEXPRESS,1433")
+                datFile.WriteLine(Dns.GetHostName() & "\SQLEXPRESS,1433")
                 datFile.WriteLine("05")
                 datFile.WriteLine("1071")
                 datFile.WriteLine("0")
@@ -2876,7 +2866,7 @@ Module BradaDex
                 Dim allLines() As String = File.ReadAllLines(strDatFile)
 
                 If allLines(0) = String.Empty Then
-                    allLines(0) = Dns.GetHostName().ToString() & "\SQLEXPRESS,1433"
+                    allLines(0) = Dns.GetHostName() & "\SQLEXPRESS,1433"
                 End If
                 modSvrSQL = allLines(0)
                 mPos = allLines(1)

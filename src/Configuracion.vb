@@ -27,14 +27,14 @@ Public Class Configuracion
             For i As Integer = 0 To Environment.GetCommandLineArgs.Count - 1
                 Select Case i
                     Case 1
-                        mPos = Environment.GetCommandLineArgs(i).ToString
+                        mPos = Environment.GetCommandLineArgs(i)
                     Case 2
-                        modSvrSQL = Environment.GetCommandLineArgs(i).ToString
+                        modSvrSQL = Environment.GetCommandLineArgs(i)
                         ' Keep this in step with the string built in TxbInstancia_TextChanged.
                         ' Connection Timeout is in seconds.
                         modStrCnnBDPdv = "Server=" + modSvrSQL + ";uid=sa;pwd=YOUR_PASSWORD;database=BDPdv;Connection Timeout=10"
                     Case 3
-                        mEmp = Environment.GetCommandLineArgs(i).ToString
+                        mEmp = Environment.GetCommandLineArgs(i)
                 End Select
             Next
         End If
@@ -410,7 +410,7 @@ Public Class Configuracion
     Sub ClearData(ByVal ctlcol As Control.ControlCollection)
         For Each ctl As Control In ctlcol
             If TypeOf ctl Is TextBox Then
-                If DirectCast(ctl, TextBox).Name = "TxbPOS" Then Continue For
+                If ctl.Name = "TxbPOS" Then Continue For
                 DirectCast(ctl, TextBox).Clear()
             ElseIf (ctl.Controls IsNot Nothing) OrElse (ctl.Controls.Count <> 0) Then
                 ClearData(ctl.Controls)
@@ -879,7 +879,7 @@ Public Class Configuracion
                             ' still attempted afterwards.
                             Try
                                 posParam.Value = pos
-                                Dim result = cmd.ExecuteScalar() ' ExecuteScalar en lugar de ExecuteNonQuery
+                                cmd.ExecuteScalar() ' ExecuteScalar en lugar de ExecuteNonQuery
                                 res.Exito = True
 
                             Catch ex As Exception

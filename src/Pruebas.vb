@@ -197,7 +197,7 @@ Public Class Pruebas
         ' Recurses into container controls so that nested text boxes are cleared too.
         For Each ctl As Control In ctlcol
             If TypeOf ctl Is TextBox Then
-                If CType(ctl, TextBox).Name = "TxbPOS" Then
+                If ctl.Name = "TxbPOS" Then
 
                 Else
                     CType(ctl, TextBox).Clear()
