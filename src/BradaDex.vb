@@ -27,7 +27,7 @@ Module BradaDex
     ''' </summary>
     Public mVtasPortDefault As String = "30173"
     Public mInitPort As String = "30171"
-    Public mVtasPort As String = "30173"
+    Public mVtasPort As String = mVtasPortDefault
     ''' <summary>
     ''' Shared by every operation. BradaDexVenta reloads it for its POS on each sale;
     ''' cancellation, reprint, INIKEY, SHOWCONF and the TCP client use it as they find it, including
@@ -2742,7 +2742,7 @@ Module BradaDex
                 Catch ex As Exception
                     'Quiere decir que no existe la bandera y ya sea valor
                     ' lo llenamos con un default 
-                    mVtasPort = 30173
+                    mVtasPort = mVtasPortDefault
 
                 End Try
 
@@ -2767,7 +2767,7 @@ Module BradaDex
                 datFile.WriteLine("1071")
                 datFile.WriteLine("0")
                 datFile.WriteLine("30171")
-                datFile.WriteLine("30173")
+                datFile.WriteLine(mVtasPortDefault)
                 datFile.Close()
             Catch E As Exception
                 MsgBox(E.Message)
@@ -2830,7 +2830,7 @@ Module BradaDex
                 Catch ex As Exception
                     'Quiere decir que no existe la bandera y ya sea valor
                     ' lo llenamos con un default 
-                    mVtasPort = 30173
+                    mVtasPort = mVtasPortDefault
 
                 End Try
 
@@ -2853,7 +2853,7 @@ Module BradaDex
                 datFile.WriteLine("1071")
                 datFile.WriteLine("0")
                 datFile.WriteLine("30171")
-                datFile.WriteLine("30173")
+                datFile.WriteLine(mVtasPortDefault)
                 datFile.Close()
             Catch E As Exception
                 MsgBox(E.Message)
