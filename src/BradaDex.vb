@@ -468,7 +468,7 @@ Module BradaDex
     ''' <returns></returns>
     Public Function BradaDexGrabarConfiguracionStunnel(ConfiguracionBradaDex As JalveTec) As JalveTec
 
-        'Se declara un objeto de tipo JalveTeces que sera donde se asignara las configuraciones que nos regrese el servicicio  
+        'Se declara un objeto de tipo JalveTec que sera donde se asignara las configuraciones que nos regrese el servicicio  
         Dim ConfiguracionGuardada As New JalveTec
 
         ' The parameter hides the module-level ConfiguracionBradaDex inside this method, so
@@ -2198,7 +2198,7 @@ Module BradaDex
     End Function
 
     ''' <summary>
-    ''' Convierte una respuesta de Bradadex a una clase ParametrosBradadex
+    ''' Convierte una respuesta de Bradadex a una clase TelmeDorRespuestaTransaccion
     ''' </summary>
     ''' <param name="stRespuesta">Respuesta del servicio Bradadex</param>
     ''' <returns></returns>
@@ -2493,7 +2493,7 @@ Module BradaDex
     End Function
 
     ''' <summary>
-    ''' Convierte la respuesta de configuracion a una clase ParametrosBradadex
+    ''' Convierte la respuesta de configuracion a una clase JalveTec
     ''' </summary>
     ''' <param name="stRespuesta">Respuesta de la configuracion</param>
     ''' <returns></returns>
