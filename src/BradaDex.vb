@@ -2,7 +2,6 @@ Imports System.IO
 Imports System.Text.Encoding
 Imports System.Text
 Imports System.Text.RegularExpressions
-Imports System.ServiceProcess
 Imports System.Globalization
 Imports System.Diagnostics
 Imports System.Data
